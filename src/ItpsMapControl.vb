@@ -24,6 +24,8 @@ Public Interface ItpsMapControl
     Function getLayerName(ByVal index As Integer) As String
     Sub addLayerFromFile(ByVal sFile As String)
     Sub deleteLayer(ByVal index As Integer)
+    'Whether the layer at index is shown
+    Default Property Item(ByVal index As Integer) As Boolean
 
     Sub showHelpInfo()
     Function getCurrentExtents() As Extents

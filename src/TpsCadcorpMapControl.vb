@@ -76,10 +76,10 @@ Public Class TpsCadcorpMapControl
             sRect = TPS.theMapControl.GetDatasetExtent(i)
             ' The first layer sets the box and later ones can only widen it.
             If i = 0 Then
-                TPS.theMapControl.SplitExtent(getFullExtents.xMin, getFullExtents.yMin, Nothing, getFullExtents.xMax, getFullExtents.yMax, Nothing, TPS.theMapControl.GetViewExtent)
+                TPS.theMapControl.SplitExtent(getFullExtents.xMin, getFullExtents.yMin, Nothing, getFullExtents.xMax, getFullExtents.yMax, Nothing, sRect)
             Else
                 Dim r As New ItpsMapControl.Extents
-                TPS.theMapControl.SplitExtent(r.xMin, r.yMin, Nothing, r.xMax, r.yMax, Nothing, TPS.theMapControl.GetViewExtent)
+                TPS.theMapControl.SplitExtent(r.xMin, r.yMin, Nothing, r.xMax, r.yMax, Nothing, sRect)
 
                 ' Grow the running box to enclose r. For example (0,0)-(10,10) and (5,-2)-(20,8)
                 ' give (0,-2)-(20,10).
@@ -130,7 +130,7 @@ Public Class TpsCadcorpMapControl
         Return Me.TPS.NumberOfOverlays
     End Function
 
-    Public Property LayerVisibility(ByVal index As Integer) As Boolean
+    Public Property LayerVisibility(ByVal index As Integer) As Boolean Implements ItpsMapControl.Item
         Get
             ' Any status other than Disabled counts as visible, including Hittable.
             Return Not (TPS.Overlays(index).Status = Trimble.TPS.Controls.TpsSisControls.TpsSisOverlay.OverlayStatus.Disabled)

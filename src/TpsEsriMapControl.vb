@@ -124,6 +124,40 @@ Public Class TpsEsriMapControl
 
         Return ((numEntities))
     End Function
+
+    ''' <summary>
+    ''' Object ids, in layer order, of the features in the layers named sLayer whose sField equals
+    ''' sSearch; empty when none match or the layer or field is not there. The values are compared
+    ''' here, not in a where clause. With bPanToFirstResult the map is centred on the first match at
+    ''' the same scale.
+    ''' </summary>
+    Public Function search(ByVal sLayer As String, ByVal sField As String, ByVal sSearch As String, ByVal bPanToFirstResult As Boolean) As String() Implements ItpsMapControl.search
+        Dim results As New List(Of String)
+        Dim pFirst As ESRI.ArcGIS.Geodatabase.IFeature = Nothing
+
+        For eIndex As Integer = 0 To ESRIMap.LayerCount - 1
+            Dim table As ESRI.ArcGIS.Geodatabase.ITable = TryCast(ESRIMap.Layer(eIndex), ESRI.ArcGIS.Geodatabase.ITable)
+            If table IsNot Nothing AndAlso ESRIMap.Layer(eIndex).Name = sLayer Then
+                Dim iField As Integer = table.FindField(sField)
+                If iField >= 0 Then
+                    Dim pCursor As ESRI.ArcGIS.Geodatabase.ICursor = table.Search(Nothing, False)
+                    Dim pRow As ESRI.ArcGIS.Geodatabase.IRow = pCursor.NextRow()
+                    Do While pRow IsNot Nothing
+                        If Not IsDBNull(pRow.Value(iField)) AndAlso pRow.Value(iField).ToString() = sSearch Then
+                            results.Add(pRow.OID.ToString())
+                            If pFirst Is Nothing Then pFirst = TryCast(pRow, ESRI.ArcGIS.Geodatabase.IFeature)
+                        End If
+                        pRow = pCursor.NextRow()
+                    Loop
+                End If
+            End If
+        Next
+
+        If bPanToFirstResult AndAlso pFirst IsNot Nothing Then
+            ESRIMap.CenterAt(CType(pFirst.Shape.Envelope, ESRI.ArcGIS.Geometry.IArea).Centroid)
+        End If
+        Return results.ToArray()
+    End Function
     Public Function TpsGetMapControl() As ESRI.ArcGIS.Controls.AxMapControl
         Return ESRIMap
 
