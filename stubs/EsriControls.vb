@@ -106,10 +106,12 @@ Namespace Global.ESRI.ArcGIS.Controls
             End Set
         End Property
 
-        Public Sub CenterAt(ByVal center As IPoint)
-            Dim dx As Double = center.X - (view(0) + view(2)) / 2
-            Dim dy As Double = center.Y - (view(1) + view(3)) / 2
+        Private Sub Shift(ByVal dx As Double, ByVal dy As Double)
             view = New Double() {view(0) + dx, view(1) + dy, view(2) + dx, view(3) + dy}
+        End Sub
+
+        Public Sub CenterAt(ByVal center As IPoint)
+            Shift(center.X - (view(0) + view(2)) / 2, center.Y - (view(1) + view(3)) / 2)
         End Sub
 
         ''' <summary>A pixel of the client area in map units through the current view, y upwards.</summary>
@@ -128,7 +130,7 @@ Namespace Global.ESRI.ArcGIS.Controls
         ''' <summary>Moves the view by the drag so far, so that the map follows the pointer.</summary>
         Public Sub Pan()
             Dim corner As Double() = ToMap(latest)
-            CenterAt(New PointClass With {.X = (view(0) + view(2)) / 2 + pressedAt(0) - corner(0), .Y = (view(1) + view(3)) / 2 + pressedAt(1) - corner(1)})
+            Shift(pressedAt(0) - corner(0), pressedAt(1) - corner(1))
         End Sub
 
         ''' <summary>The engine's button mask, 1 left, 2 right, 4 middle, from the WinForms buttons.</summary>

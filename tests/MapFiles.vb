@@ -1,3 +1,6 @@
+' Mono's Windows Forms measures fonts through cairo, which crashes when two threads do so at once.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>Small map files written by the tests, and the extents they read back.</summary>
 Module MapFiles
     Function WriteMap(ByVal extension As String, ByVal ParamArray lines() As String) As String
