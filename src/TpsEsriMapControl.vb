@@ -71,7 +71,7 @@ Public Class TpsEsriMapControl
             If s <> Nothing Then
                 For eIndex As Integer = 0 To ESRIMap.LayerCount - 1
                     Dim layer As ESRI.ArcGIS.Carto.ILayer = ESRIMap.Layer(eIndex)
-                    If layer.name = s Then
+                    If layer.Name = s Then
                         Dim checked As Boolean = False
 
                         If Not checked Then
@@ -122,7 +122,7 @@ Public Class TpsEsriMapControl
             End If
         Next
 
-        Return ((numEntities))
+        Return numEntities
     End Function
 
     ''' <summary>
@@ -243,7 +243,6 @@ Public Class TpsEsriMapControl
         Select Case e.button
             Case 1
                 If gDragStatus = eDragStatus.StartDrag Then
-                    gDragStatus = eDragStatus.StartDrag
                     ' TrackRectangle lets the user drag a box, and the extent becomes that box.
                     ' Moving to Dragging stops a second track during the same press.
                     ESRIMap.Extent = ESRIMap.TrackRectangle()
