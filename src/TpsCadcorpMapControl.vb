@@ -56,8 +56,6 @@ Public Class TpsCadcorpMapControl
         Return iReturn
     End Function
     Public Function getCurrentExtents() As ItpsMapControl.Extents Implements ItpsMapControl.getCurrentExtents
-        Dim sRect As String
-        sRect = TPS.theMapControl.GetDisplayExtent
         getCurrentExtents = New ItpsMapControl.Extents
         TPS.theMapControl.SplitExtent(getCurrentExtents.xMin, getCurrentExtents.yMin, Nothing, getCurrentExtents.xMax, getCurrentExtents.yMax, Nothing, TPS.theMapControl.GetViewExtent)
         Trace.WriteLine("CurrentExtents1:" & getCurrentExtents.xMin.ToString() & "," & getCurrentExtents.yMin.ToString() & "->" & getCurrentExtents.xMax.ToString() & "," & getCurrentExtents.yMax.ToString())
@@ -72,7 +70,7 @@ Public Class TpsCadcorpMapControl
 
         getFullExtents = New ItpsMapControl.Extents
         Dim sRect As String
-        For i As Integer = 0 To (numLayers - 1) Step 1
+        For i As Integer = 0 To numLayers - 1
             sRect = TPS.theMapControl.GetDatasetExtent(i)
             ' The first layer sets the box and later ones can only widen it.
             If i = 0 Then

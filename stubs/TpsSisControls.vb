@@ -61,10 +61,6 @@ Namespace Global.Trimble.TPS.Controls.TpsSisControls
             Return ToExtent(View)
         End Function
 
-        Public Function GetDisplayExtent() As String
-            Return ToExtent(View)
-        End Function
-
         Public Function GetDatasetExtent(ByVal overlay As Integer) As String
             Return ToExtent(Overlays(overlay).Extent)
         End Function
